@@ -67,11 +67,12 @@ Public Class LabSite
                             Optional ByVal accepted As String = "N", Optional ByVal outlet As String = Nothing) As String
         patientNo = If(patientNo, Random.Next(100000000, 999999999).ToString("0000000000"))
         Dim billSerial As String = If(outlet, Me.Outlet) & "-" & billNo
+        Dim testCode As String = Guid.NewGuid().ToString("N").Substring(0, 12)
         Sql("INSERT INTO patient (pt_no, ptc_name, ptc_servno) VALUES (:p0, 'Test Patient', :p1) ON CONFLICT DO NOTHING", patientNo, serviceNo)
-        Sql("INSERT INTO prodmast VALUES (:p0, :p0) ON CONFLICT DO NOTHING", testName)
+        Sql("INSERT INTO prodmast VALUES (:p0, :p1)", testCode, testName)
         Sql("INSERT INTO billmast VALUES (:p0, :p1, now(), :p2)", billSerial, billNo, patientNo)
         Sql("INSERT INTO testresult (bmc_slno, bmc_cnt, pd_code, tsc_pdcodesub, smc_slno, laboutlet, tsc_frlaboutlet, tsc_smpdelivered, tsc_smpaccepted) " &
-            "VALUES (:p0, 1, :p1, :p1, :p2, :p3, :p3, 'N', :p4)", billSerial, testName, sampleNo, If(outlet, Me.Outlet), accepted)
+            "VALUES (:p0, 1, :p1, :p1, :p2, :p3, :p3, 'N', :p4)", billSerial, testCode, sampleNo, If(outlet, Me.Outlet), accepted)
         Return billSerial
     End Function
 
