@@ -154,7 +154,7 @@ Partial Class LabResult_SampleCancellation
 
             End If
 
-            If objData.Rows.Count <= 0 AndAlso fromsave = False Then
+            If objData.Rows.Count <= 0 Then
                 Me.rptCancelGrid.DataSource = objData
                 Me.rptCancelGrid.DataBind()
                 _genFun.RunScript(Me, "SetPagination();", True)
