@@ -108,6 +108,7 @@ top: 0px;">
                                         <th style="font-size:11px !important;width:10% !important;text-align:center">Bill No</th>
                                         <th style="font-size:11px !important;width:10% !important;text-align:center">Date</th>
                                         <th style="font-size:11px !important;width:10% !important;text-align:center">UHID</th>
+                                        <th style="font-size:11px !important;width:10% !important;text-align:center">Patient Name</th>
                                         <th style="font-size:11px !important;width:10% !important;text-align:center">Item Code</th>
                                         <th style="font-size:11px !important;width:22% !important;text-align:center"> Name</th>
                                         <th style="font-size:11px !important;width:20% !important" >Select</th>
