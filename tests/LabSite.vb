@@ -25,10 +25,10 @@ Public Class LabSite
     End Function
 
     ''Opens the page, which sends the user to the sign-in stand-in and back
-    Public Sub SignIn(Optional ByVal userCode As String = "U1")
+    Public Sub SignIn(Optional ByVal userCode As String = "U1", Optional ByVal hoCode As String = "H1", Optional ByVal lbCode As String = Nothing)
         Dim signInUri = Client.GetAsync(Address & PagePath).Result.RequestMessage.RequestUri
         Html = Post(signInUri.ToString(), New Dictionary(Of String, String) From {
-            {"UserCode", userCode}, {"UserName", "Tester"}, {"HoCode", "H1"}, {"LbCode", Outlet}})
+            {"UserCode", userCode}, {"UserName", "Tester"}, {"HoCode", hoCode}, {"LbCode", If(lbCode, Outlet)}})
     End Sub
 
     ''Posts the page's form back with its own fields, changed by the given ones

@@ -26,6 +26,16 @@ Public Class SearchTests
     End Sub
 
     <Fact>
+    Public Sub WithoutALabOutletTheTypeListFollowsTheHospitalsOutlet()
+        Dim site As New LabSite()
+        Dim hospital As String = "H" & site.Outlet.Substring(1)
+        LabSite.Sql("INSERT INTO laboutlet VALUES (:p0, :p1, 'Main lab')", site.Outlet, hospital)
+        LabSite.Sql("INSERT INTO labparameter (mh_code, lb_code, lpc_enablesrvcenosearch) VALUES (:p1, :p0, 'Y')", site.Outlet, hospital)
+        site.SignIn(hoCode:=hospital, lbCode:="")
+        Assert.Contains("Service #", site.Html)
+    End Sub
+
+    <Fact>
     Public Sub BlankOrWrongDatesShowTheWarning()
         Dim site As New LabSite()
         site.SignIn()
