@@ -3,4 +3,4 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 ./start.sh
-dotnet test tests/Tests.vbproj -nologo
+SITE_URL=http://127.0.0.1:${PORT:-8080} dotnet test tests/Tests.vbproj -nologo
