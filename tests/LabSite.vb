@@ -18,16 +18,16 @@ Public Class LabSite
     Private ReadOnly Client As New HttpClient(New HttpClientHandler() With {.CookieContainer = New CookieContainer()})
     Private Shared ReadOnly Random As New Random()
 
-    Public Function Open() As String
+    ''Opens the page; answers the address it ended at
+    Public Function Open() As Uri
         Dim response = Client.GetAsync(Address & PagePath).Result
         Html = response.Content.ReadAsStringAsync().Result
-        Return response.RequestMessage.RequestUri.AbsolutePath
+        Return response.RequestMessage.RequestUri
     End Function
 
     ''Opens the page, which sends the user to the sign-in stand-in and back
     Public Sub SignIn(Optional ByVal userCode As String = "U1", Optional ByVal hoCode As String = "H1", Optional ByVal lbCode As String = Nothing)
-        Dim signInUri = Client.GetAsync(Address & PagePath).Result.RequestMessage.RequestUri
-        Html = Post(signInUri.ToString(), New Dictionary(Of String, String) From {
+        Html = Post(Open().ToString(), New Dictionary(Of String, String) From {
             {"UserCode", userCode}, {"UserName", "Tester"}, {"HoCode", hoCode}, {"LbCode", If(lbCode, Outlet)}})
     End Sub
 

@@ -7,7 +7,7 @@ Public Class SignInTests
         site.AddTest("100001", "HB-" & site.Outlet)
         site.AddTest("100002", "GLU-" & site.Outlet, outlet:="X" & site.Outlet.Substring(1))
 
-        Assert.Equal("/Login.aspx", site.Open())
+        Assert.Equal("/Login.aspx", site.Open().AbsolutePath)
         site.SignIn()
 
         Assert.Contains("HB-" & site.Outlet, site.Html)
