@@ -108,10 +108,14 @@ Partial Class LabResult_SampleCancellation
                         Condition = Condition & " AND billmast.pt_no  ='" & txtSeachId.Value.Trim().Replace("'", "''") & "' "
                     End If
                 Case "BW"
-                    txtSeachId.Value = txtSeachId.Value.Trim().PadLeft(6, "0"c)
-                    Condition = Condition & " AND billmast.bm_no  ='" & txtSeachId.Value.Trim().Replace("'", "''") & "' "
+                    If txtSeachId.Value.Trim.Length > 0 Then
+                        txtSeachId.Value = txtSeachId.Value.Trim().PadLeft(6, "0"c)
+                        Condition = Condition & " AND billmast.bm_no  ='" & txtSeachId.Value.Trim().Replace("'", "''") & "' "
+                    End If
                 Case "SW"
-                    Condition = Condition & " AND testresult.smc_slno  ='" & txtSeachId.Value.Trim().Replace("'", "''") & "' "
+                    If txtSeachId.Value.Trim.Length > 0 Then
+                        Condition = Condition & " AND testresult.smc_slno  ='" & txtSeachId.Value.Trim().Replace("'", "''") & "' "
+                    End If
                 Case "SR"
                     Condition = Condition & " AND (SELECT upper(PATIENT.PTC_SERVNO) FROM PATIENT WHERE PATIENT.PT_NO    =billmast.pt_no) like '%" & txtSeachId.Value.Trim.ToUpper.Replace("'", "''") & "%' "
             End Select
@@ -232,7 +236,7 @@ Partial Class LabResult_SampleCancellation
                         If hdnCancelReasonParam.Value = "Y" Then
                             .CancelReason = DirectCast(cancel.FindControl("ddlCancelreason"), DropDownList).SelectedItem.Text
                         Else
-                            .CancelReason = DirectCast(cancel.FindControl("txtCancelReason"), HtmlInputText).Value.Trim.Replace("'", "''")
+                            .CancelReason = DirectCast(cancel.FindControl("txtCancelReason"), HtmlInputText).Value.Trim
                         End If
                         .SampCollRequired = hidSampCollRequired.Value.Trim()
                     End With

@@ -24,9 +24,9 @@ Public Class SaveTests
         Dim second As String = site.AddTest("000502", "SECOND-" & site.Outlet)
         site.SignIn()
 
-        Assert.Contains("ShowError('Info','Cancelled successfully", Save(site, "Reason one", "Reason two"))
+        Assert.Contains("ShowError('Info','Cancelled successfully", Save(site, "Patient's request", "Wrong test"))
         Assert.Equal(2L, LabSite.Sql("SELECT COUNT(*) FROM testresult WHERE bmc_slno IN (:p0, :p1) AND tsc_cancel = 'Y' AND tsc_canceluser = 'U1' " &
-                                     "AND tsd_canceldate IS NOT NULL AND tsc_cancelreason = 'Reason ' || CASE bmc_slno WHEN :p0 THEN 'one' ELSE 'two' END", first, second))
+                                     "AND tsd_canceldate IS NOT NULL AND tsc_cancelreason = CASE bmc_slno WHEN :p0 THEN :p2 ELSE :p3 END", first, second, "Patient's request", "Wrong test"))
         Assert.DoesNotContain("FIRST-" & site.Outlet, site.Html)
         Assert.DoesNotContain("SECOND-" & site.Outlet, site.Html)
     End Sub
