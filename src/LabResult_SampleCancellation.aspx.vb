@@ -130,7 +130,7 @@ Partial Class LabResult_SampleCancellation
                 _genFun.RunScript(Me, "$('#btnclose').removeAttr('disabled');", True)
                 Dim i As Integer
                 With rptCancelGrid
-                    For i = 0 To CInt(rptCancelGrid.Items.Count - 1)
+                    For i = 0 To rptCancelGrid.Items.Count - 1
                         If hdnCancelReasonParam.Value = "Y" Then
                             DirectCast(rptCancelGrid.Items(i).FindControl("txtCancelReason"), HtmlInputText).Visible = False
                             DirectCast(rptCancelGrid.Items(i).FindControl("ddlCancelreason"), DropDownList).Visible = True
